@@ -4,7 +4,7 @@ Imports System.Net
 Public Class Updater
 
     Dim ReadToClose As Boolean = False
-    Dim link As String = "https://updates.example/Global-Access/raw/master/LastedVersionFiles.zip"
+    Dim link As String = ConfigurationManager.AppSettings("UpdateLink")
     Dim speedtimer As Stopwatch = New Stopwatch()
     Dim InstallPath As String
 
@@ -35,8 +35,8 @@ Public Class Updater
 
         Try
             Dim client As New WebClient()
-            AddHandler client.DownloadProgressChanged, AddressOf client_ProgressChanged
-            AddHandler client.DownloadFileCompleted, AddressOf client_DownloadCompleted
+            AddHandler client.DownloadProgressChanged, Sub(s, args) Invoke(New DownloadProgressChangedEventHandler(AddressOf client_ProgressChanged), s, args)
+            AddHandler client.DownloadFileCompleted, Sub(s, args) Invoke(New AsyncCompletedEventHandler(AddressOf client_DownloadCompleted), s, args)
 
             My.Computer.FileSystem.CreateDirectory("C:\GA_temp")
 
@@ -106,7 +106,7 @@ Public Class Updater
         LabelSize.Text = "Starting..."
 
         Try
-            Process.Start(InstallPath & "\Global Access.exe")
+            Process.Start(IO.Path.Combine(InstallPath, "Global Access.exe"))
             ReadToClose = True
             End
         Catch ex As Exception
