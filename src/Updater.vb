@@ -41,13 +41,13 @@ Public Class Updater
             My.Computer.FileSystem.CreateDirectory("C:\GA_temp")
 
             Try
-                My.Computer.FileSystem.DeleteFile("C:\GA_temp\files.tmp")
+                My.Computer.FileSystem.DeleteFile("C:\GA_temp\files.zip")
             Catch ex As Exception
             End Try
 
             speedtimer.Start()
 
-            client.DownloadFileAsync(New Uri(link), "C:\GA_temp\files.tmp")
+            client.DownloadFileAsync(New Uri(link), "C:\GA_temp\files.zip")
         Catch ex As Exception
             MsgBox("Could not download the update(s)!", MsgBoxStyle.Critical, "Global Access")
             ReadToClose = True
@@ -60,7 +60,7 @@ Public Class Updater
     Private Sub client_ProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
         Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
-        Dim percentage As Double = bytesIn / totalBytes * 100
+        Dim percentage As Double = If(totalBytes > 0, bytesIn / totalBytes * 100, 0)
         LabelSize.Text = "Downloaded: " & Math.Round((bytesIn / 1024) / 1000, 2).ToString() & " MB out of " & Math.Round((totalBytes / 1024) / 1000, 2).ToString() & " MB"
         ProgressBarSystem.Value = Integer.Parse(Math.Truncate(percentage).ToString())
         LabelPourcentage.Text = Integer.Parse(Math.Truncate(percentage).ToString()) & "%"
@@ -81,19 +81,27 @@ Public Class Updater
     Private Sub Extractor_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles Extractor.DoWork
 
         Try
-            My.Computer.FileSystem.DeleteDirectory(InstallPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            My.Computer.FileSystem.DeleteDirectory("C:\GA_temp\files", FileIO.DeleteDirectoryOption.DeleteAllContents)
         Catch ex As Exception
         End Try
         Try
-            My.Computer.FileSystem.CreateDirectory(InstallPath)
+            My.Computer.FileSystem.CreateDirectory("C:\GA_temp\files")
         Catch ex As Exception
         End Try
 
         Try
             Dim Sh As Shell32.Shell = New Shell32.Shell
-            Dim ZipFile As Shell32.Folder = Sh.NameSpace(InstallPath)
-            Dim Files As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files.tmp")
+            Dim ZipFile As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files")
+            Dim Files As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files.zip")
             ZipFile.CopyHere(Files.Items, 4)
+            Do While ZipFile.Items.Count < Files.Items.Count
+                Threading.Thread.Sleep(100)
+            Loop
+            Try
+                My.Computer.FileSystem.DeleteDirectory(InstallPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            Catch ex As Exception
+            End Try
+            My.Computer.FileSystem.CopyDirectory("C:\GA_temp\files", InstallPath, True)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
             ReadToClose = True
