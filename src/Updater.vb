@@ -3,7 +3,7 @@ Imports System.Net
 
 Public Class Updater
 
-    Dim ReadToClose As Boolean = False
+    Dim ReadyToClose As Boolean = False
     Dim link As String = ConfigurationManager.AppSettings("UpdateLink")
     Dim speedtimer As Stopwatch = New Stopwatch()
     Dim InstallPath As String
@@ -16,7 +16,7 @@ Public Class Updater
 
 
     Private Sub Updater_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        If Not ReadToClose Then
+        If Not ReadyToClose Then
             If MsgBox("Do you want to cancel the update(s)?", vbQuestion + vbYesNo, "Global Access") = vbYes Then
                 Try
                     My.Computer.FileSystem.DeleteDirectory("C:\GA_temp", FileIO.DeleteDirectoryOption.DeleteAllContents)
@@ -50,7 +50,7 @@ Public Class Updater
             client.DownloadFileAsync(New Uri(link), "C:\GA_temp\files.zip")
         Catch ex As Exception
             MsgBox("Could not download the update(s)!", MsgBoxStyle.Critical, "Global Access")
-            ReadToClose = True
+            ReadyToClose = True
             End
         End Try
 
@@ -71,7 +71,7 @@ Public Class Updater
         speedtimer.Stop()
         If e.Error IsNot Nothing OrElse e.Cancelled Then
             MsgBox("Could not download the update(s)!", MsgBoxStyle.Critical, "Global Access")
-            ReadToClose = True
+            ReadyToClose = True
             End
         End If
         LabelSize.Text = "Installing..."
@@ -104,7 +104,7 @@ Public Class Updater
             My.Computer.FileSystem.CopyDirectory("C:\GA_temp\files", InstallPath, True)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
-            ReadToClose = True
+            ReadyToClose = True
             End
         End Try
 
@@ -115,11 +115,11 @@ Public Class Updater
 
         Try
             Process.Start(IO.Path.Combine(InstallPath, "Global Access.exe"))
-            ReadToClose = True
+            ReadyToClose = True
             End
         Catch ex As Exception
             MsgBox("Could not start Global Access!", MsgBoxStyle.Critical, "Global Access")
-            ReadToClose = True
+            ReadyToClose = True
             End
         End Try
     End Sub
