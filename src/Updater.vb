@@ -91,10 +91,10 @@ Public Class Updater
 
         Try
             Dim Sh As Shell32.Shell = New Shell32.Shell
-            Dim ZipFile As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files")
-            Dim Files As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files.zip")
-            ZipFile.CopyHere(Files.Items, 4)
-            Do While ZipFile.Items.Count < Files.Items.Count
+            Dim Destination As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files")
+            Dim Archive As Shell32.Folder = Sh.NameSpace("C:\GA_temp\files.zip")
+            Destination.CopyHere(Archive.Items, 4)
+            Do While Destination.Items.Count < Archive.Items.Count
                 Threading.Thread.Sleep(100)
             Loop
             Try
