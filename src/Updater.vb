@@ -58,12 +58,12 @@ Public Class Updater
 
 
     Private Sub client_ProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
-        Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
-        Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        Dim bytesIn As Double = e.BytesReceived
+        Dim totalBytes As Double = e.TotalBytesToReceive
         Dim percentage As Double = If(totalBytes > 0, bytesIn / totalBytes * 100, 0)
         LabelSize.Text = "Downloaded: " & Math.Round((bytesIn / 1024) / 1000, 2).ToString() & " MB out of " & Math.Round((totalBytes / 1024) / 1000, 2).ToString() & " MB"
-        ProgressBarSystem.Value = Integer.Parse(Math.Truncate(percentage).ToString())
-        LabelPourcentage.Text = Integer.Parse(Math.Truncate(percentage).ToString()) & "%"
+        ProgressBarSystem.Value = CInt(Math.Truncate(percentage))
+        LabelPourcentage.Text = CInt(Math.Truncate(percentage)) & "%"
         LabelSpeed.Text = "Speed: " & Math.Round(((bytesIn / 1024) / 1000) / speedtimer.Elapsed.TotalSeconds, 2).ToString() & " MB/s"
     End Sub
 
